@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 Imports System
-Module AppRegistry
+Public Module AppRegistry
     Public Const RootKeyPath As String = "HKEY_CURRENT_USER\Software\Dralano\APPY7"
     ''' <summary>
     ''' Yields defaultValue when the value name is absent.

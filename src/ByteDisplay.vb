@@ -1,6 +1,6 @@
 Imports System.Text
 
-Module ByteDisplay
+Public Module ByteDisplay
     ''' <summary>
     ''' Decimal byte values, each followed by a space, e.g. {1, 255} gives "1 255 ".
     ''' </summary>

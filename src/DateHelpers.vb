@@ -1,4 +1,4 @@
-Module DateHelpers
+Public Module DateHelpers
     ''' <summary>
     ''' Counts days from 30 Nov 1983 into a UInt16, so only dates from the base up to 65535 days
     ''' later convert. The day after the base gives 1.

@@ -3,7 +3,7 @@
 ''' picks a group and the last digit picks the entry. Renumbering an entry changes which text every
 ''' caller gets for that number.
 ''' </summary>
-Module MessageTable
+Public Module MessageTable
 
     ''' <summary>
     ''' Returns the text for messageId. Codes 1 to 429 are defined, with gaps. Values below 1 return

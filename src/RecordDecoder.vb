@@ -1,4 +1,4 @@
-Module RecordDecoder
+Public Module RecordDecoder
     Public ColumnNames As String()
     Public RawBuffer As Byte()
     Public ColumnAliases As String()

@@ -6,7 +6,7 @@ Imports System.BitConverter
 ''' use BitConverter byte order, dates and times are ASCII digits, and text carries a one-, two- or
 ''' three-byte length before its UTF-8 bytes.
 ''' </summary>
-Module TypedValueCodec
+Public Module TypedValueCodec
 
     ''' <summary>
     ''' Empty text yields an empty string. So does text whose UTF-8 form is a single byte, because

@@ -1,0 +1,7 @@
+CREATE TABLE IF NOT EXISTS tt (
+    a BIGINT UNSIGNED NOT NULL PRIMARY KEY,
+    b LONGTEXT,
+    p INT,
+    d INT,
+    c INT
+);
