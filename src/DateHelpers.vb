@@ -62,7 +62,7 @@ Public Module DateHelpers
             ReDim ab(hexLength \ 2 - 1)
 
 
-            For i As Integer = 1 To Len(hexText) Step 2
+            For i As Integer = 1 To Math.Min(hexLength, Len(hexText)) Step 2
                 ab((i - 1) \ 2) = CByte("&h" & Mid(hexText, i, 2))
             Next
         End If

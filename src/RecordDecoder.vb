@@ -84,7 +84,7 @@ Public Module RecordDecoder
                         Case 8      'DateTime
                             Dim d As DateTime
                             d = DateTime.FromBinary(BitConverter.ToInt64(data, i))
-                            result(k) = d.ToString("yyyyMMddhhmmss")
+                            result(k) = d.ToString("yyyyMMddHHmmss")
                             i = i + 14
                         Case 25     'Date=Minutes from 1997/03/20
                             Dim days As Integer = BitConverter.ToInt32(data, i)

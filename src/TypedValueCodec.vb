@@ -9,8 +9,7 @@ Imports System.BitConverter
 Public Module TypedValueCodec
 
     ''' <summary>
-    ''' Empty text yields an empty string. So does text whose UTF-8 form is a single byte, because
-    ''' UBound must exceed zero.
+    ''' Empty text yields an empty string; any other text is encrypted.
     ''' </summary>
     Function EncryptText(text As String, counter As ULong) As String
         Dim s As String
@@ -19,7 +18,7 @@ Public Module TypedValueCodec
         If Len(text) = 0 Then
         Else
             Dim ab() As Byte = System.Text.Encoding.UTF8.GetBytes(text)
-            If UBound(ab) > 0 Then
+            If UBound(ab) >= 0 Then
                 s = crypto.EncryptWithCounter(ab, counter)
             End If
         End If
@@ -226,7 +225,7 @@ Public Module TypedValueCodec
                     i = i + 2
                 Case TypeCodes.dtINT32, TypeCodes.dtSing
                     i = i + 4
-                Case TypeCodes.dtDoub, TypeCodes.dtCs64
+                Case TypeCodes.dtDoub, TypeCodes.dtCs64, TypeCodes.dtINT64
                     i = i + 8
                 Case TypeCodes.dtDtime
                     i = i + 14
@@ -268,6 +267,8 @@ Public Module TypedValueCodec
                         Return ToSingle(data, pos).ToString
                     Case TypeCodes.dtDoub
                         Return ToDouble(data, pos).ToString
+                    Case TypeCodes.dtINT64
+                        Return ToInt64(data, pos).ToString
                     Case TypeCodes.dtDtime
                         Dim sdd As String = Encoding.UTF8.GetString(data, pos, 14)
                         Return New Date(sdd.Substring(0, 4), sdd.Substring(4, 2), sdd.Substring(6, 2), sdd.Substring(8, 2), sdd.Substring(10, 2), sdd.Substring(12, 2)).ToString
