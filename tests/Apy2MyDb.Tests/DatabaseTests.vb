@@ -19,4 +19,15 @@ Public Class DatabaseTests
         Assert.Equal(1, CloseBoxes(Sub() result = Database.ExecuteSql("select * from no_such_table", True)))
         Assert.Equal(-1, result)
     End Sub
+
+    <Fact>
+    Sub LastRunStampIsSavedAndReadBack()
+        Database.ExecuteSql("delete from tt where d=0 and p=3", True)
+        Assert.Equal(CLng(ToDayNumber(Now.Date.AddDays(-1))), GetLastRunStamp())
+        Dim rows As DataTable = Database.SelectSq("select a from tt where d=0 and p=3", "")
+        Assert.Equal(1, rows.Rows.Count)
+        Dim key As ULong = rows.Rows(0)("a")
+        Database.ExecuteSql(Database.BuildSaveSql("b='" & EncryptText("12345", key) & "'", key, 3, 0, 0), True)
+        Assert.Equal(12345L, GetLastRunStamp())
+    End Sub
 End Class
