@@ -29,7 +29,7 @@ Public Class AesCbc
 
     ''' <summary>Strips PKCS#7 padding; data whose padding is not valid comes back unchanged.</summary>
     Public Shared Function Unpad(data As Byte()) As Byte()
-        If data Is Nothing OrElse data.Length = 0 OrElse data.Length Mod 16 <> 0 Then Return data
+        If data.Length = 0 OrElse data.Length Mod 16 <> 0 Then Return data
         Dim n As Integer = data(data.Length - 1)
         If n < 1 OrElse n > 16 Then Return data
         For i As Integer = data.Length - n To data.Length - 1

@@ -30,8 +30,9 @@ Public Class CodecTests
         For i As Integer = 0 To Types.Length - 1
             Assert.Equal(expected(i), FindValue(data, i, 0))
         Next
-        Assert.Equal("abc", FindStoredValue(crypto.EncryptWithCounter(data, 4), 9, 4))
-        Assert.Equal("", FindStoredValue(crypto.EncryptWithCounter(data, 4), 9, 5))
+        Dim stored As String = crypto.EncryptWithCounter(data, 4)
+        Assert.Equal("abc", FindStoredValue(stored, 9, 4))
+        Assert.Equal("", FindStoredValue(stored, 9, 5))
         Dim found As String = Nothing
         Assert.Equal(1, CloseBoxes(Sub() found = FindValue({0, dtINT32, 1}, 0, 0)))
         Assert.Equal("", found)
