@@ -237,7 +237,7 @@ Public Module TypedValueCodec
                     i32 = data(i)
                     i = i + i32 + 1
                 Case TypeCodes.dtTXT16
-                    i32 = ToInt16(data, i)
+                    i32 = ToUInt16(data, i)
                     i = i + i32 + 2
                 Case TypeCodes.dtTXT24
                     ' The three length bytes go into a four-byte buffer whose top byte stays zero,
@@ -434,7 +434,7 @@ er1:
                         asOutput(thisk) = System.Text.Encoding.UTF8.GetString(data, i + 1, i32)
                         i = i + i32 + 1
                     Case TypeCodes.dtTXT16
-                        i32 = ToInt16(data, i)
+                        i32 = ToUInt16(data, i)
                         asOutput(thisk) = System.Text.Encoding.UTF8.GetString(data, i + 2, i32)
                         i = i + i32 + 2
                     Case TypeCodes.dtTXT24

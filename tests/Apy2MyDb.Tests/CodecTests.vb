@@ -1,7 +1,7 @@
 Public Class CodecTests
     Private ReadOnly crypto As New CryptoHelper
     Private Shared ReadOnly Types As Byte() = {dtBIT, dtBYTE, dtINT16, dtINT32, dtCs64, dtSing, dtDoub, dtDtime, dtINT64, dtTEXT, dtMEMO, dtSTIME, dtSD, dtTEXT, dtINT32, dtSD}
-    Private Shared ReadOnly Values As String() = {"1", "200", "-300", "70000", "12.34", "1.5", "2.25", "2026-01-02 15:04:05", "9000000000", "abc", New String("m"c, 300), "15:04:05", "2026-01-02", New String("t"c, 70000), "x", "no date"}
+    Private Shared ReadOnly Values As String() = {"1", "200", "-300", "70000", "12.34", "1.5", "2.25", "2026-01-02 15:04:05", "9000000000", "abc", New String("m"c, 40000), "15:04:05", "2026-01-02", New String("t"c, 70000), "x", "no date"}
 
     <Fact>
     Sub EncryptTextComesBackWithItsKey()
@@ -15,7 +15,9 @@ Public Class CodecTests
         Dim expected As String() = {"1", "200", "-300", "70000", "12.34", "1.5", "2.25", CDate("2026-01-02 15:04:05").ToString, "9000000000", "abc", Values(10), "15:04:05", CStr(#1/2/2026#), Values(13), "-", "-"}
         RecordDecoder.DefaultValues = Enumerable.Repeat("-", Types.Length).ToArray()
         Dim output(Types.Length - 1) As String
-        Assert.Equal(1, ParseValues(SerializeValues(Values, Types), output))
+        Dim parsed As Integer
+        Assert.Equal(0, CloseBoxes(Sub() parsed = ParseValues(SerializeValues(Values, Types), output)))
+        Assert.Equal(1, parsed)
         Assert.Equal(expected, output)
         output = New String(Types.Length - 1) {}
         Assert.Equal(1, LoadValues(EncryptValues(Values, Types, 9), output, 9))
@@ -27,9 +29,11 @@ Public Class CodecTests
     Sub FindValueFindsEachTypeByIndex()
         Dim data As Byte() = SerializeValues(Values, Types)
         Dim expected As String() = {"1", "200", "-300", "70000", "12.34", "1.5", "2.25", CDate("2026-01-02 15:04:05").ToString, "9000000000", "abc", Values(10), TimeSerial(15, 4, 5).ToString, #1/2/2026#.ToString, Values(13), "", ""}
-        For i As Integer = 0 To Types.Length - 1
-            Assert.Equal(expected(i), FindValue(data, i, 0))
-        Next
+        Assert.Equal(0, CloseBoxes(Sub()
+                                       For i As Integer = 0 To Types.Length - 1
+                                           Assert.Equal(expected(i), FindValue(data, i, 0))
+                                       Next
+                                   End Sub))
         Dim stored As String = crypto.EncryptWithCounter(data, 4)
         Assert.Equal("abc", FindStoredValue(stored, 9, 4))
         Assert.Equal("", FindStoredValue(stored, 9, 5))
