@@ -3,10 +3,10 @@ Imports System
 Public Module AppRegistry
     Public Const RootKeyPath As String = "HKEY_CURRENT_USER\Software\Dralano\APPY7"
     ''' <summary>
-    ''' Yields defaultValue when the value name is absent.
+    ''' Yields defaultValue when the value name or the key is absent.
     ''' </summary>
     Function ReadRegistry(keyPath As String, subKey As String, valueName As String, defaultValue As String) As String
-        Return My.Computer.Registry.GetValue(keyPath & "\" & subKey, valueName, defaultValue).ToString
+        Return If(My.Computer.Registry.GetValue(keyPath & "\" & subKey, valueName, defaultValue), defaultValue).ToString
     End Function
 
     ''' <summary>

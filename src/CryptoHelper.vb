@@ -68,7 +68,12 @@ Public Class CryptoHelper
     End Function
 
     Public Function RandomAsciiString(ByVal length As Integer) As String
-        Return System.Text.Encoding.ASCII.GetString(Me.GenerateRandomKey(length, 16))
+        Dim ab As Byte() = Me.GenerateRandomKey(length, 16)
+        ' Keeps the low seven bits, so that no byte falls outside ASCII and turns into "?".
+        For i As Integer = 0 To UBound(ab)
+            ab(i) = ab(i) And 127
+        Next
+        Return System.Text.Encoding.ASCII.GetString(ab)
     End Function
 
     ' Hashes the data with SHA256 and hashes the result again until
@@ -139,6 +144,7 @@ Public Class CryptoHelper
         If base64Text = "" Then Return pbAnswer
         ' Convert the Base64 encoded string to a byte array
         Dim pbuCiphertext As Byte() = CryptoSysAPI.Cnv.FromBase64(base64Text)
+        If pbuCiphertext.Length < SaltLength + 2 Then Return pbAnswer
         ' Extract the initialization vector appended to the end of the cipher-text
         Dim pbSalt(KeyLength - 1) As Byte
         Array.Copy(pbuCiphertext, UBound(pbuCiphertext) - pbSalt.Length + 1, pbSalt, 0, pbSalt.Length)
@@ -319,7 +325,10 @@ Public Class CryptoHelper
     End Function
 
     Public Function DecryptBlowfishText(ByVal stamp As Integer, ByVal cipherText As String, Optional ByVal skip As Integer = 4) As String
-        Return System.Text.Encoding.[Default].GetString(Me.DecryptBlowfishPayload(stamp, cipherText)).Substring(skip)
+        ' A failed decryption gives a one-byte error code; text shorter than skip, as that is, gives "".
+        Dim s As String = System.Text.Encoding.[Default].GetString(Me.DecryptBlowfishPayload(stamp, cipherText))
+        If s.Length < skip Then Return ""
+        Return s.Substring(skip)
     End Function
 
     Public Function ToUnicodeString(ByVal value As Long) As String

@@ -106,6 +106,6 @@ Public Module DateHelpers
         AddDays = d0
     End Function
     Function WeekdayOffset(dayNum As Byte) As Byte 'correction daynum->view
-        Return dayNum + Weekday(DateTime.Now.Date, FirstDayOfWeek.System) - Weekday(DateTime.Now.Date, FirstDayOfWeek.Sunday)
+        Return (dayNum + Weekday(DateTime.Now.Date, FirstDayOfWeek.System) - Weekday(DateTime.Now.Date, FirstDayOfWeek.Sunday) + 7) Mod 7
     End Function
 End Module

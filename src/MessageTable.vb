@@ -310,7 +310,7 @@ Public Module MessageTable
                     Case 6 : result += "Mail filtering rules have been modified. Discard changes?"
                     Case 7 : result += "Are you sure to delete the following attachment:"
                     Case 8 : result += "Cannot find the original message; attachments may be lost."
-                    Case 9 : result += "Error: Parsing email unsuccessful."""
+                    Case 9 : result += "Error: Parsing email unsuccessful."
                 End Select
             Case 20
                 Select Case iO

@@ -85,7 +85,7 @@ Public Module RecordDecoder
                             Dim d As DateTime
                             d = DateTime.FromBinary(BitConverter.ToInt64(data, i))
                             result(k) = d.ToString("yyyyMMddHHmmss")
-                            i = i + 14
+                            i = i + 8
                         Case 25     'Date=Minutes from 1997/03/20
                             Dim days As Integer = BitConverter.ToInt32(data, i)
                             ' The value counts minutes, e.g. 1440 gives 1997-03-21.
@@ -105,7 +105,7 @@ Public Module RecordDecoder
                             result(k) = System.Text.Encoding.UTF8.GetString(data, i + 1, j)
                             i = i + 1 + j
                         Case 254    'Utf8,length:2byte
-                            j = BitConverter.ToInt16(data, i)
+                            j = BitConverter.ToUInt16(data, i)
                             result(k) = System.Text.Encoding.UTF8.GetString(data, i + 2, j)
                             i = i + 2 + j
                         Case 253    'Utf8,length:3byte

@@ -106,13 +106,13 @@ Public Module TypedValueCodec
                 If value <> "0" Then about(2) = 1
             Case TypeCodes.dtBYTE
                 ReDim about(2)
-                about(2) = Convert.ToByte(value)
+                about(2) = CByte(value)
             Case TypeCodes.dtINT16
                 ReDim about(3)
-                GetBytes(Convert.ToInt16(value)).CopyTo(about, lengpos)
+                GetBytes(CShort(value)).CopyTo(about, lengpos)
             Case TypeCodes.dtINT32
                 ReDim about(5)
-                GetBytes(Convert.ToInt32(value)).CopyTo(about, lengpos)
+                GetBytes(CInt(value)).CopyTo(about, lengpos)
             Case TypeCodes.dtCs64
                 ReDim about(9)
 
@@ -145,7 +145,7 @@ Public Module TypedValueCodec
 
             Case TypeCodes.dtINT64
                 ReDim about(9)
-                Dim i64 As Int64 = Convert.ToInt64(value)
+                Dim i64 As Int64 = CLng(value)
                 GetBytes(i64).CopyTo(about, lengpos)
 
             ' The stored type code is replaced by TXT8, TXT16 or TXT24 according to the UTF-8 byte
@@ -479,7 +479,7 @@ er:
                 Return True
             Case Else
         End Select
-        If Len(flags) > 6 Then s1 = Mid(flags, 6)
+        If Len(flags) > 6 Then s1 = Mid(flags, 6, 1)
         Return s1 = "1"
 
     End Function
@@ -500,7 +500,8 @@ er:
             Dim dr1 As DataRow = ds1.Rows(0)
             recKey = dr1.Item("a")
             b8 = crypto.DecryptBytesWithCounter(dr1.Item("b").ToString, recKey)
-            If b8 IsNot Nothing Then s1 = System.Text.Encoding.UTF8.GetString(b8)
+            ' The saved text is the number, Chr(17) and a flag; the number is the part before Chr(17).
+            If b8 IsNot Nothing Then s1 = Split(System.Text.Encoding.UTF8.GetString(b8), Chr(17))(0)
 
 
             dr1 = Nothing

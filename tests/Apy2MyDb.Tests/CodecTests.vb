@@ -77,5 +77,12 @@ Public Class CodecTests
         Assert.True(IsFlagSet("0000000", imp_aktif))
         Assert.False(IsFlagSet("0000000", 2))
         Assert.True(IsFlagSet("00000", 2))
+        Assert.True(IsFlagSet("0000010", 2))
+    End Sub
+
+    <Fact>
+    Sub IntegerFieldsRoundFractions()
+        Dim data As Byte() = SerializeValues({"3.7", "-2.2", "1.6", "5000000000.4"}, {dtINT32, dtINT16, dtBYTE, dtINT64})
+        Assert.Equal({"4", "-2", "2", "5000000000"}, {0, 1, 2, 3}.Select(Function(i) FindValue(data, i, 0)))
     End Sub
 End Class

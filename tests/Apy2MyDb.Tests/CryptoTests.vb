@@ -28,6 +28,7 @@ Public Class CryptoTests
         Assert.NotEqual(crypto.GenerateRandomKey(20, 16), crypto.GenerateRandomKey(20, 16))
         Assert.Equal(12, crypto.RandomAsciiString(12).Length)
         Assert.NotEqual(crypto.RandomAsciiString(12), crypto.RandomAsciiString(12))
+        Assert.InRange(crypto.RandomAsciiString(1000).Count(Function(c) c = "?"c), 0, 100)
         CryptoState.c0035 = Nothing
         Dim table As Byte() = crypto.GenerateKeyTable()
         Assert.Equal(1024, table.Length)
@@ -74,6 +75,7 @@ Public Class CryptoTests
 
         Assert.Equal(Encoding.ASCII.GetBytes("abcdHello"), crypto.DecryptBlowfishPayload(1234, text))
         Assert.Equal("Hello", crypto.DecryptBlowfishText(1234, text))
+        Assert.Equal("", crypto.DecryptBlowfishText(999, text))
         Assert.Equal(New Byte() {3}, crypto.DecryptBlowfishPayload(999, text))
         Assert.Equal(New Byte() {1}, crypto.DecryptBlowfishPayload(1234, "xy1234567"))
         Assert.Equal(New Byte() {1}, crypto.DecryptBlowfishPayload(1234, text & "z"))

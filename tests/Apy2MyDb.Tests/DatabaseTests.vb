@@ -27,7 +27,7 @@ Public Class DatabaseTests
         Dim rows As DataTable = Database.SelectSq("select a from tt where d=0 and p=3", "")
         Assert.Equal(1, rows.Rows.Count)
         Dim key As ULong = rows.Rows(0)("a")
-        Database.ExecuteSql(Database.BuildSaveSql("b='" & EncryptText("12345", key) & "'", key, 3, 0, 0), True)
+        Database.ExecuteSql(Database.BuildSaveSql("b='" & EncryptText("12345" & Chr(17) & "0", key) & "'", key, 3, 0, 0), True)
         Assert.Equal(12345L, GetLastRunStamp())
     End Sub
 End Class

@@ -51,8 +51,18 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Sub WeekdayOffsetIsZeroWhenTheWeekStartsOnSunday()
+    Sub WeekdayOffsetShiftsToTheSystemWeek()
         Assert.Equal(CByte(3), WeekdayOffset(3))
+        Dim before As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim monday As Globalization.CultureInfo = CType(before.Clone(), Globalization.CultureInfo)
+        monday.DateTimeFormat.FirstDayOfWeek = DayOfWeek.Monday
+        Threading.Thread.CurrentThread.CurrentCulture = monday
+        Try
+            Assert.Equal(CByte(6), WeekdayOffset(0))
+            Assert.Equal(CByte(0), WeekdayOffset(1))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = before
+        End Try
     End Sub
 
     <Fact>

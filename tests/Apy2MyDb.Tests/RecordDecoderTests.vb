@@ -12,10 +12,11 @@ Public Class RecordDecoderTests
         r.AddRange(BitConverter.GetBytes(0.5F))
         r.AddRange(New Byte() {7, 8})
         r.AddRange(BitConverter.GetBytes(New Date(2026, 1, 2, 15, 4, 5).ToBinary()))
+        r.AddRange(New Byte() {6, 2, 9})
         Dim data As Byte() = r.ToArray()
 
         Dim fields As String() = DecodeRecordFields(data, 8)
-        Assert.Equal({"1", "-7", New String("A"c, 300), ChrW(233), "1997-03-21", "12:00", "", "20260102150405"}, fields)
+        Assert.Equal({"1", "-7", New String("A"c, 300), ChrW(233), "1997-03-21", "12:00", "9", "20260102150405"}, fields)
 
         Dim decoded As String() = Nothing
         Assert.Equal(1, CloseBoxes(Sub() decoded = DecodeRecordFields(data, 3)))
