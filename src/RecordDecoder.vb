@@ -32,7 +32,7 @@ Public Module RecordDecoder
                     ' depends on the type.
                     i = i + 2
                     Select Case t
-                        Case 10, 12          'Char
+                        Case TypeCodes.dtTEXT, TypeCodes.dtMEMO 'Char
                             Dim cnt As Integer
                             cnt = data(i)
                             i = i + 1
@@ -56,43 +56,43 @@ Public Module RecordDecoder
                             ' Encoding.Default is the machine's ANSI code page, so the text
                             ' depends on system locale.
                             result(k) = System.Text.Encoding.Default.GetString(val)
-                        Case 1 'Boolean
+                        Case TypeCodes.dtBIT 'Boolean
                             If data(i) = 0 Then
                                 result(k) = "0"
                             Else : result(k) = "1"
                             End If
                             i += 1
-                        Case 2              'Byte
+                        Case TypeCodes.dtBYTE 'Byte
                             result(k) = data(i).ToString
                             i = i + 1
-                        Case 3              'short
+                        Case TypeCodes.dtINT16 'short
                             result(k) = BitConverter.ToInt16(data, i).ToString
                             i = i + 2
-                        Case 4              'integer
+                        Case TypeCodes.dtINT32 'integer
                             result(k) = BitConverter.ToInt32(data, i).ToString
                             i = i + 4
-                        Case 5
+                        Case TypeCodes.dtCs64
                             ' The stored value is scaled by 10000 and "/" yields a Double, e.g.
                             ' 25000 becomes 2.5.
                             result(k) = (BitConverter.ToInt64(data, i) / 10000).ToString
                             i = i + 8
-                        Case 6: result(k) = BitConverter.ToSingle(data, i).ToString : i = i + 4
-                        Case 7: result(k) = BitConverter.ToDouble(data, i).ToString : i = i + 8
-                        Case 9              'int64
+                        Case TypeCodes.dtSing: result(k) = BitConverter.ToSingle(data, i).ToString : i = i + 4
+                        Case TypeCodes.dtDoub: result(k) = BitConverter.ToDouble(data, i).ToString : i = i + 8
+                        Case TypeCodes.dtINT64 'int64
                             result(k) = BitConverter.ToInt64(data, i).ToString
                             i = i + 8
-                        Case 8      'DateTime
+                        Case TypeCodes.dtDtime 'DateTime
                             Dim d As DateTime
                             d = DateTime.FromBinary(BitConverter.ToInt64(data, i))
                             result(k) = d.ToString("yyyyMMddHHmmss")
                             i = i + 8
-                        Case 25     'Date=Minutes from 1997/03/20
-                            Dim days As Integer = BitConverter.ToInt32(data, i)
+                        Case TypeCodes.dtSD 'Date=Minutes from 1997/03/20
+                            Dim minutes As Integer = BitConverter.ToInt32(data, i)
                             ' The value counts minutes, e.g. 1440 gives 1997-03-21.
-                            Dim de As DateTime = DateAdd(DateInterval.Minute, days, New Date(1997, 3, 20))
+                            Dim de As DateTime = DateAdd(DateInterval.Minute, minutes, New Date(1997, 3, 20))
                             result(k) = de.ToString("yyyy-MM-dd")
                             i = i + 4
-                        Case 22     'Time
+                        Case TypeCodes.dtSTIME 'Time
                             Dim d As DateTime
                             Dim delta As Single = BitConverter.ToSingle(data, i)
                             ' d starts at midnight, so delta is a fraction of a day, e.g. 0.5
@@ -100,15 +100,15 @@ Public Module RecordDecoder
                             d = d.AddDays(delta)
                             result(k) = d.ToString("HH:mm")
                             i = i + 4
-                        Case 255    'Utf8,length:1byte
+                        Case TypeCodes.dtTXT8 'Utf8,length:1byte
                             j = data(i)
                             result(k) = System.Text.Encoding.UTF8.GetString(data, i + 1, j)
                             i = i + 1 + j
-                        Case 254    'Utf8,length:2byte
+                        Case TypeCodes.dtTXT16 'Utf8,length:2byte
                             j = BitConverter.ToUInt16(data, i)
                             result(k) = System.Text.Encoding.UTF8.GetString(data, i + 2, j)
                             i = i + 2 + j
-                        Case 253    'Utf8,length:3byte
+                        Case TypeCodes.dtTXT24 'Utf8,length:3byte
                             ' b has four bytes and b(3) stays 0, so the three-byte little-endian
                             ' length is zero-extended to Int32.
                             Dim b(3) As Byte
