@@ -6,7 +6,7 @@ Public Class CryptoHelper
     Private Const ByteRange As Integer = 256         ' (2^8) for 8-bit shift division
     Private Const Sha256DigestSize As Integer = 32   ' SHA256 digest size in bytes
     Private Const MaxDigestSize As Integer = 128
-    Private Const SaltLength As Integer = 16
+    Private Const IvLength As Integer = 16
 
     Private benchStart As Date
     Private benchEnd As Date
@@ -34,25 +34,25 @@ Public Class CryptoHelper
     '@return	Decrypted bytes
     Public Function DecryptPayload(ByVal base64Text As String, ByVal password As Byte(), Optional ByVal derivedKeyLength As Integer = Aes256KeyLength, Optional ByVal iterations As Integer = 7437) As Byte()
 
-        Dim jSalt() As Byte
-        jSalt = CryptoSysAPI.Cnv.FromBase64(base64Text)
+        Dim cipherText() As Byte
+        cipherText = CryptoSysAPI.Cnv.FromBase64(base64Text)
 
-        Dim key(Aes256KeyLength - 1) As Byte
-        Array.Copy(jSalt, UBound(jSalt) - key.Length + 1, key, 0, key.Length)    ' get the salt contained in cipher text
-        ReDim Preserve jSalt(0 To UBound(jSalt) - key.Length)
+        Dim salt(Aes256KeyLength - 1) As Byte
+        Array.Copy(cipherText, UBound(cipherText) - salt.Length + 1, salt, 0, salt.Length)    ' get the salt contained in cipher text
+        ReDim Preserve cipherText(0 To UBound(cipherText) - salt.Length)
 
         ' Get the initialization vector
-        Dim mac(KeyLength - 1) As Byte
-        Array.Copy(jSalt, UBound(jSalt) - mac.Length + 1, mac, 0, mac.Length)    ' get the IV contained in cipher text
-        ReDim Preserve jSalt(0 To UBound(jSalt) - mac.Length)
+        Dim iv(KeyLength - 1) As Byte
+        Array.Copy(cipherText, UBound(cipherText) - iv.Length + 1, iv, 0, iv.Length)    ' get the IV contained in cipher text
+        ReDim Preserve cipherText(0 To UBound(cipherText) - iv.Length)
 
         ' Derive key
         Dim DerivedKey As Byte()
-        DerivedKey = CryptoSysAPI.Pbe.Kdf2(derivedKeyLength, password, key, iterations)
+        DerivedKey = CryptoSysAPI.Pbe.Kdf2(derivedKeyLength, password, salt, iterations)
 
         ' Decrypt and strip padding
         Return CryptoSysAPI.Aes256.Unpad( _
-            CryptoSysAPI.Aes256.Decrypt(jSalt, DerivedKey, CryptoSysAPI.Mode.CBC, mac))
+            CryptoSysAPI.Aes256.Decrypt(cipherText, DerivedKey, CryptoSysAPI.Mode.CBC, iv))
 
     End Function
 
@@ -105,32 +105,30 @@ Public Class CryptoHelper
     '@return	Base64 encoded string including key offset and initialization vector
     Public Function EncryptWithCounter(ByVal plainBytes As Byte(), Optional ByVal counter As ULong = 0) As String
         ' Get initialization vector
-        Dim pbSalt(KeyLength - 1) As Byte
-        pbSalt = GenerateRandomKey(KeyLength, KeyLength)
+        Dim iv As Byte() = GenerateRandomKey(KeyLength, KeyLength)
         ' Use random keyoffset to feed into permutation tables
         Dim iKeyOffset As Integer = CryptoSysAPI.Rng.Number(1, 65535)
-        Dim pkk() As Byte = CreatePermutationKey(iKeyOffset, KeyLength)
+        Dim permKey() As Byte = CreatePermutationKey(iKeyOffset, KeyLength)
         ' Add string terminator and int64 stamp (in little-endian order)
-        Dim u() As Byte = plainBytes
-        Dim v() As Byte = BitConverter.GetBytes(counter)
-        Dim pbIn(u.Length + v.Length) As Byte
-        u.CopyTo(pbIn, 0)
-        pbIn(u.Length) = CryptoState.c0030
-        v.CopyTo(pbIn, u.Length + 1)
+        Dim stamp() As Byte = BitConverter.GetBytes(counter)
+        Dim pbIn(plainBytes.Length + stamp.Length) As Byte
+        plainBytes.CopyTo(pbIn, 0)
+        pbIn(plainBytes.Length) = CryptoState.c0030
+        stamp.CopyTo(pbIn, plainBytes.Length + 1)
         Dim pbPaddedPlaintext() As Byte = CryptoSysAPI.Aes128.Pad(pbIn)
-        Dim pbCipherText() As Byte = CryptoSysAPI.Aes128.Encrypt(pbPaddedPlaintext, pkk, CryptoSysAPI.Mode.CBC, pbSalt)
-        ReDim Preserve pbCipherText(0 To UBound(pbCipherText) + SaltLength + 2)
-        pbCipherText(UBound(pbCipherText) - SaltLength - 1) = Convert.ToByte(iKeyOffset \ ByteRange)
-        pbCipherText(UBound(pbCipherText) - SaltLength) = Convert.ToByte(iKeyOffset Mod ByteRange)
-        pbSalt.CopyTo(pbCipherText, UBound(pbCipherText) - SaltLength + 1)
+        Dim pbCipherText() As Byte = CryptoSysAPI.Aes128.Encrypt(pbPaddedPlaintext, permKey, CryptoSysAPI.Mode.CBC, iv)
+        ReDim Preserve pbCipherText(0 To UBound(pbCipherText) + IvLength + 2)
+        pbCipherText(UBound(pbCipherText) - IvLength - 1) = Convert.ToByte(iKeyOffset \ ByteRange)
+        pbCipherText(UBound(pbCipherText) - IvLength) = Convert.ToByte(iKeyOffset Mod ByteRange)
+        iv.CopyTo(pbCipherText, UBound(pbCipherText) - IvLength + 1)
 
         Return CryptoSysAPI.Cnv.ToBase64(pbCipherText)
     End Function
 
     Public Function EncryptTextWithCounter(ByVal plainText As String, Optional ByVal counter As ULong = 0) As String
         ' Convert into byte array
-        Dim strPlaintext As Byte() = System.Text.Encoding.UTF8.GetBytes(plainText)
-        Return EncryptWithCounter(strPlaintext, counter)
+        Dim plainBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(plainText)
+        Return EncryptWithCounter(plainBytes, counter)
     End Function
 
     ' Decrypts a Base64-encoded cipher-text that includes the key offset and the
@@ -140,28 +138,27 @@ Public Class CryptoHelper
     '@param	counter	Optional stamp to check for successful decryption
     '@return	The plain bytes
     Public Function DecryptBytesWithCounter(ByVal base64Text As String, Optional ByVal counter As ULong = 0) As Byte()
-        Dim pbAnswer As Byte() = Nothing
-        If base64Text = "" Then Return pbAnswer
+        If base64Text = "" Then Return Nothing
         ' Convert the Base64 encoded string to a byte array
         Dim pbuCiphertext As Byte() = CryptoSysAPI.Cnv.FromBase64(base64Text)
-        If pbuCiphertext.Length < SaltLength + 2 Then Return pbAnswer
+        If pbuCiphertext.Length < IvLength + 2 Then Return Nothing
         ' Extract the initialization vector appended to the end of the cipher-text
-        Dim pbSalt(KeyLength - 1) As Byte
-        Array.Copy(pbuCiphertext, UBound(pbuCiphertext) - pbSalt.Length + 1, pbSalt, 0, pbSalt.Length)
+        Dim iv(KeyLength - 1) As Byte
+        Array.Copy(pbuCiphertext, UBound(pbuCiphertext) - iv.Length + 1, iv, 0, iv.Length)
         ' Read the original keyoffset value
-        Dim iKeyOffset As Integer = pbuCiphertext(UBound(pbuCiphertext) - SaltLength - 1) * ByteRange + pbuCiphertext(UBound(pbuCiphertext) - SaltLength)
+        Dim iKeyOffset As Integer = pbuCiphertext(UBound(pbuCiphertext) - IvLength - 1) * ByteRange + pbuCiphertext(UBound(pbuCiphertext) - IvLength)
         ' Use the keyoffset to feed into permutation tables
-        Dim pkk() As Byte = CreatePermutationKey(iKeyOffset, KeyLength)
+        Dim permKey() As Byte = CreatePermutationKey(iKeyOffset, KeyLength)
         ' Drop the initialization vector and keyoffset from the cipher-text
-        ReDim Preserve pbuCiphertext(0 To UBound(pbuCiphertext) - (SaltLength + 2))
+        ReDim Preserve pbuCiphertext(0 To UBound(pbuCiphertext) - (IvLength + 2))
         ' Decrypt ciphertext back into padded PlainText and remove padding
-        Dim PaddedText() As Byte = CryptoSysAPI.Aes128.Decrypt(pbuCiphertext, pkk, CryptoSysAPI.Mode.CBC, pbSalt)
-        If PaddedText.Length = 0 Then Return pbAnswer
+        Dim PaddedText() As Byte = CryptoSysAPI.Aes128.Decrypt(pbuCiphertext, permKey, CryptoSysAPI.Mode.CBC, iv)
+        If PaddedText.Length = 0 Then Return Nothing
         Dim pbText() As Byte = CryptoSysAPI.Aes128.Unpad(PaddedText)
         ' Extract and check stamp
         Try
-            Dim w As Long = BitConverter.ToInt64(pbText, UBound(pbText) - 7)
-            If w = counter And pbText(UBound(pbText) - 8) = CryptoState.c0030 Then
+            Dim stamp As Long = BitConverter.ToInt64(pbText, UBound(pbText) - 7)
+            If stamp = counter And pbText(UBound(pbText) - 8) = CryptoState.c0030 Then
                 ' Remove string terminator and stamp
                 ReDim Preserve pbText(0 To UBound(pbText) - 9)
                 Return pbText
@@ -169,7 +166,7 @@ Public Class CryptoHelper
         Catch ex As Exception
             Return Nothing
         End Try
-        Return pbAnswer
+        Return Nothing
     End Function
 
     Public Function DecryptTextWithCounter(ByVal cipherText As String, Optional ByVal counter As ULong = 0) As String
@@ -287,41 +284,40 @@ Public Class CryptoHelper
     End Function
 
     Public Function DecryptBlowfishPayload(ByVal stamp As Long, ByVal cipherText As String) As Byte()
-        Dim qw As Boolean = False
+        Dim invalid As Boolean = False
         If RecordDecoder.RecordData Is Nothing Then
-            qw = True
+            invalid = True
         End If
         If cipherText.Length < 10 Then
-            qw = True
+            invalid = True
         End If
         If (cipherText.Length - 2) Mod 8 <> 0 Then
-            qw = True
+            invalid = True
         End If
-        If qw Then
+        If invalid Then
             Return New Byte() {1}
         End If
-        Dim c As Integer = Asc(cipherText.Substring(0, 1)) * ByteRange + Asc(cipherText.Substring(1, 1))
-        Dim PermKey As Byte() = Me.CreateRecordPermutationKey(c, 16)
+        Dim keyOffset As Integer = Asc(cipherText.Substring(0, 1)) * ByteRange + Asc(cipherText.Substring(1, 1))
+        Dim PermKey As Byte() = Me.CreateRecordPermutationKey(keyOffset, KeyLength)
         Dim iVector As String = cipherText.Substring(2, 8)
-        Dim pp As String = cipherText.Substring(10)
-        Dim len As Long = pp.Length
-        If len = 0 Then
+        Dim cipherBody As String = cipherText.Substring(10)
+        If cipherBody.Length = 0 Then
             Return New Byte() {2}
         End If
-        Dim pb() As Byte = System.Text.Encoding.[Default].GetBytes(pp)
-        Dim ivv() As Byte = System.Text.Encoding.[Default].GetBytes(iVector)
-        Dim pp2 As Byte() = CryptoSysAPI.Blowfish.Decrypt(pb, PermKey, CryptoSysAPI.Mode.CBC, ivv)
-        If pp2 Is Nothing Then
+        Dim cipherBytes() As Byte = System.Text.Encoding.[Default].GetBytes(cipherBody)
+        Dim ivBytes() As Byte = System.Text.Encoding.[Default].GetBytes(iVector)
+        Dim plainBytes As Byte() = CryptoSysAPI.Blowfish.Decrypt(cipherBytes, PermKey, CryptoSysAPI.Mode.CBC, ivBytes)
+        If plainBytes Is Nothing Then
             Return New Byte() {4}
         End If
-        Dim tm As Long = BitConverter.ToInt32(pp2, 0)
-        If stamp <> tm Then
+        Dim decryptedStamp As Long = BitConverter.ToInt32(plainBytes, 0)
+        If stamp <> decryptedStamp Then
             Return New Byte() {3}
         End If
         ' skip the 4-byte stamp at the start and the padding at the end
-        Dim pp3(UBound(pp2) - 4 - 1 - pp2(UBound(pp2))) As Byte
-        Array.Copy(pp2, 4, pp3, 0, pp3.Length)
-        Return pp3
+        Dim result(UBound(plainBytes) - 4 - 1 - plainBytes(UBound(plainBytes))) As Byte
+        Array.Copy(plainBytes, 4, result, 0, result.Length)
+        Return result
     End Function
 
     Public Function DecryptBlowfishText(ByVal stamp As Integer, ByVal cipherText As String, Optional ByVal skip As Integer = 4) As String
@@ -386,46 +382,46 @@ Public Class CryptoHelper
 
     Public Function DecryptAes256Payload(ByVal strInput As String, ByVal password As String) As Byte()
 
-        Dim strOutput As Byte() = Nothing
-        Dim pbuCipher As Byte() = New Byte(15) {}
+        Dim plainBytes As Byte() = Nothing
+        Dim iv As Byte() = New Byte(IvLength - 1) {}
         If Len(strInput) = 0 Or Len(password) = 0 Then
             Return New Byte(0) {}
         End If
         Dim n As Integer
 
-        Dim pbuKeyBytes As Byte() = System.Text.Encoding.[Default].GetBytes(password)
+        Dim passwordBytes As Byte() = System.Text.Encoding.[Default].GetBytes(password)
         Dim pbuCiphertext As Byte() = System.Text.Encoding.[Default].GetBytes(strInput)
 
         n = pbuCiphertext.Length
-        n = n - 16
+        n = n - IvLength
         '*  Extract the initialization vector and the cipher text from the
         '*  message and decrypt the text.
-        Array.Copy(pbuCiphertext, pbuCipher, 16)
-        Dim pCipher As Byte() = New Byte(pbuCiphertext.Length - 16 - 1) {}
-        Buffer.BlockCopy(pbuCiphertext, 16, pCipher, 0, pCipher.Length)
+        Array.Copy(pbuCiphertext, iv, IvLength)
+        Dim pCipher As Byte() = New Byte(pbuCiphertext.Length - IvLength - 1) {}
+        Buffer.BlockCopy(pbuCiphertext, IvLength, pCipher, 0, pCipher.Length)
 
-        Dim pKey As Byte() = CryptoSysAPI.Pbe.Kdf2(32, pbuKeyBytes, pbuCipher, 2048, CryptoSysAPI.HashAlgorithm.Sha1)
-        strOutput = CryptoSysAPI.Aes256.Decrypt(pCipher, pKey, CryptoSysAPI.Mode.CBC, pbuCipher)
+        Dim pKey As Byte() = CryptoSysAPI.Pbe.Kdf2(Aes256KeyLength, passwordBytes, iv, 2048, CryptoSysAPI.HashAlgorithm.Sha1)
+        plainBytes = CryptoSysAPI.Aes256.Decrypt(pCipher, pKey, CryptoSysAPI.Mode.CBC, iv)
 
         ' Remove the padding from the decrypted message.
-        Dim length As Integer = strOutput(n - 1)
+        Dim length As Integer = plainBytes(n - 1)
         If length <= 16 Then
-            Array.Resize(strOutput, n - length)
+            Array.Resize(plainBytes, n - length)
         Else
             Return New Byte(0) {}
         End If
 
-        '*  Check if the digest_0 has been tampered with or if the incorrect
+        '*  Check if the checksum has been tampered with or if the incorrect
         '*  key was used.
-        If (strOutput(UBound(strOutput) - 1) <> &H3) Then
+        If (plainBytes(UBound(plainBytes) - 1) <> &H3) Then
             Return New Byte(0) {}
         End If
-        Dim digest_0 As Byte = strOutput(UBound(strOutput))
-        ReDim Preserve strOutput(0 To UBound(strOutput) - 2)
-        If (ComputeByteChecksum(strOutput) <> digest_0) Then
+        Dim checksum As Byte = plainBytes(UBound(plainBytes))
+        ReDim Preserve plainBytes(0 To UBound(plainBytes) - 2)
+        If (ComputeByteChecksum(plainBytes) <> checksum) Then
             Return New Byte(0) {}
         End If
-        Return strOutput
+        Return plainBytes
     End Function
 
     ' Computes a one-byte checksum of a message.
