@@ -45,25 +45,25 @@ Public Module TypedValueCodec
     ''' stored.
     ''' </summary>
     Function SerializeValues(values As String(), types As Byte()) As Byte()
-        Dim i, lastIdx, niu As Int32
+        Dim i, lastIdx, j As Int32
         Dim ab() As Byte
         ' Starts with one element and lastIdx -1 so the first entry overwrites index 0.
         Dim asOutput(0) As Byte
-        Dim bnum As Boolean = True
+        Dim isValid As Boolean = True
         SerializeValues = Nothing
         lastIdx = -1
         For i = 0 To UBound(types)
             If Len(values(i)) > 0 Then
                 Select Case types(i)
                     Case TypeCodes.dtBIT, TypeCodes.dtBYTE, TypeCodes.dtINT16, TypeCodes.dtINT32, TypeCodes.dtCs64, TypeCodes.dtSing, TypeCodes.dtDoub, TypeCodes.dtINT64
-                        bnum = IsNumeric(values(i))
+                        isValid = IsNumeric(values(i))
                     Case TypeCodes.dtDtime, TypeCodes.dtSTIME, TypeCodes.dtSD
-                        bnum = IsDate(values(i))
+                        isValid = IsDate(values(i))
                     Case Else
                         ' Counts characters. EncodeValue applies the same limit again to the UTF-8
                         ' byte count, which can be larger.
                         If Len(values(i)) < 16777215 Then
-                            bnum = True
+                            isValid = True
                         Else
                             MsgBox("Content too long (>16 MB)")
                             ' Returns Nothing, discarding the fields already packed.
@@ -72,11 +72,11 @@ Public Module TypedValueCodec
                 End Select
 
 
-                If bnum Then
+                If isValid Then
                     ab = EncodeValue(values(i), types(i), i)
                     ReDim Preserve asOutput(lastIdx + UBound(ab) + 1)
-                    For niu = 0 To UBound(ab)
-                        asOutput(lastIdx + niu + 1) = ab(niu)
+                    For j = 0 To UBound(ab)
+                        asOutput(lastIdx + j + 1) = ab(j)
                     Next
 
                     lastIdx = lastIdx + UBound(ab) + 1
@@ -337,7 +337,6 @@ er1:
     ''' returned when no row has that key in column a.
     ''' </summary>
     Function LoadRecordRow(recordKey As ULong) As DataRow
-        Dim crypto As New CryptoHelper
         Dim s1 As String = "select * from tt where a=" & recordKey.ToString & " limit 1;"
         Dim ds1 As DataTable = Nothing
         LoadRecordRow = Nothing
@@ -492,7 +491,7 @@ er:
         Dim crypto As New CryptoHelper
         Dim recKey As ULong = 0
         Dim b8 As Byte()
-        Dim r As Boolean
+        Dim found As Boolean
         Dim s1 As String = ""
         Dim s As String = "select a,b from tt where d=0 and p=3 limit 1;"
         Dim ds1 As DataTable = Database.SelectSq(s, "")
@@ -508,13 +507,13 @@ er:
         End If
         If IsNumeric(s1) Then
             GetLastRunStamp = s1
-            r = True
+            found = True
         Else
             GetLastRunStamp = ToDayNumber(DateAdd(DateInterval.Day, -1, Now.Date))
 
         End If
 
-        If Not r Then
+        If Not found Then
 
             GetLastRunStamp = ToDayNumber(DateAdd(DateInterval.Day, -1, Now.Date))
 
