@@ -82,28 +82,23 @@ Public Module DateHelpers
         If Not IsDate(value) Then value = Now
 
         ' Integer division drops partial blocks: 12 minutes after the base gives 2.
-        Dim i0 As Int32 = DateDiff("n", baseDate, value) \ 5
-        Return i0
+        Return DateDiff("n", baseDate, value) \ 5
 
     End Function
     Function AddMinuteBlocks(blocks As Int32, Optional baseDate As Date = #3/20/1997#) As Date 'in 5-min steps
 
-        Dim d0 = DateAdd("n", blocks * 5, baseDate)
-
-        Return d0
+        Return DateAdd("n", blocks * 5, baseDate)
 
     End Function
     Function DaysSince(value As Date, Optional baseDate As Date = #3/20/1997#) As Int32
         If Not IsDate(value) Then value = Date.Now
 
-        Dim i0 As Int32 = DateDiff("d", baseDate, value)
-        DaysSince = i0
+        Return DateDiff("d", baseDate, value)
 
     End Function
 
     Function AddDays(days As Int32, Optional baseDate As Date = #3/20/1997#) As Date
-        Dim d0 = DateAdd("d", days, baseDate)
-        AddDays = d0
+        Return DateAdd("d", days, baseDate)
     End Function
     Function WeekdayOffset(dayNum As Byte) As Byte 'correction daynum->view
         Return (dayNum + Weekday(DateTime.Now.Date, FirstDayOfWeek.System) - Weekday(DateTime.Now.Date, FirstDayOfWeek.Sunday) + 7) Mod 7
