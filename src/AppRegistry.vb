@@ -33,8 +33,8 @@ Public Module AppRegistry
 
         ' Reading first creates the value as "" if it is absent, and an unchanged value is not
         ' written again.
-        Dim s0 As String = EnsureRegistryValue(valueName, "", subKey, noProductKey)
-        If s0 = newValue Then Exit Sub
+        Dim currentValue As String = EnsureRegistryValue(valueName, "", subKey, noProductKey)
+        If currentValue = newValue Then Exit Sub
         My.Computer.Registry.SetValue(RootKeyPath & keyPart, valueName, newValue, RegistryValueKind.String)
     End Sub
 

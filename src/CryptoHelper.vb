@@ -236,13 +236,13 @@ Public Class CryptoHelper
             )
         Next
         benchEnd = Now
-        Dim tssss As TimeSpan = benchEnd.Subtract(benchStart)
-        Debug.WriteLine(tssss.ToString & " " & s)
+        Dim elapsed As TimeSpan = benchEnd.Subtract(benchStart)
+        Debug.WriteLine(elapsed.ToString & " " & s)
     End Sub
 
 
     Public Sub BenchmarkHashing()
-        Dim tsss As TimeSpan
+        Dim elapsed As TimeSpan
         Dim pbb() As Byte = System.Text.Encoding.UTF8.GetBytes("asd asd ò Anna Verdirdi shared ТАНЫ Оролцоо ба Монголнголчууд Эвтэй Байхдаа.'s photo ef f")
 
         hashStart = Now
@@ -251,8 +251,8 @@ Public Class CryptoHelper
         s = Me.HashToBase64(pbb, 10437)
 
         hashEnd = Now
-        tsss = hashEnd.Subtract(hashStart)
-        Debug.WriteLine(tsss.ToString & " " & s)
+        elapsed = hashEnd.Subtract(hashStart)
+        Debug.WriteLine(elapsed.ToString & " " & s)
 
     End Sub
 
