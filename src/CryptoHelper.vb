@@ -143,7 +143,7 @@ Public Class CryptoHelper
         Dim pbuCiphertext As Byte() = CryptoSysAPI.Cnv.FromBase64(base64Text)
         If pbuCiphertext.Length < IvLength + 2 Then Return Nothing
         ' Extract the initialization vector appended to the end of the cipher-text
-        Dim iv(KeyLength - 1) As Byte
+        Dim iv(IvLength - 1) As Byte
         Array.Copy(pbuCiphertext, UBound(pbuCiphertext) - iv.Length + 1, iv, 0, iv.Length)
         ' Read the original keyoffset value
         Dim iKeyOffset As Integer = pbuCiphertext(UBound(pbuCiphertext) - IvLength - 1) * ByteRange + pbuCiphertext(UBound(pbuCiphertext) - IvLength)
